@@ -15,6 +15,7 @@ Partial Public Class Form1
     Private Sub OpenFileDialog1_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog1.FileOk
         ' pufferFile decides the table type. The open-menu handlers set it just before showing the
         ' dialog.
+        saveCsvStatus = True
         If pufferFile = "\plu.csv" Then
 
             allowStatus = False
@@ -568,7 +569,7 @@ Partial Public Class Form1
 
 
     Private Sub GridViewRize()
-
+        DataGridView1.Size = New Size(ClientSize.Width - DataGridView1.Left, ClientSize.Height - DataGridView1.Top)
     End Sub
 
     Private Sub InfoToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InfoToolStripMenuItem1.Click

@@ -449,4 +449,21 @@ Partial Public Class Form1
 
     End Sub
 
+    ''' <summary>
+    ''' Writes the table as text: the column names on the first line, then one line a row, the
+    ''' fields joined by delimiter. readPlu and readRecipe read such a file back.
+    ''' </summary>
+    Private Sub Export(ByVal table As DataTable, ByVal path As String, ByVal delimiter As String)
+        Using writer As New System.IO.StreamWriter(path, False)
+            Dim names As New List(Of String)
+            For Each column As DataColumn In table.Columns
+                names.Add(column.ColumnName)
+            Next
+            writer.WriteLine(String.Join(delimiter, names))
+            For Each row As DataRow In table.Rows
+                writer.WriteLine(String.Join(delimiter, row.ItemArray))
+            Next
+        End Using
+    End Sub
+
 End Class

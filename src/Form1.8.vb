@@ -7,11 +7,6 @@ Imports System.ComponentModel
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' &amp;H15 is the ASCII NAK control character.
-    ''' </summary>
-    Private Const nack As Int32 = &H15
-
     Private Sub SpeichernToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SpeichernToolStripMenuItem.Click
         'Speichern unter:
         If saveCsvStatus = True Then
@@ -584,6 +579,44 @@ Partial Public Class Form1
             End If
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Empties each grid cell that the scale can't take and keeps its value in
+    ''' deleteDataArrayRec or deleteDataArrayPlu at the cell's row and column. A designation must
+    ''' hold none of ";", "<", ">", which frame the record sent to the scale. PLU columns 2 to 6
+    ''' hold nothing or a number of at least 0, with a decimal comma or point; recipe columns 2
+    ''' to 13 (K1 to K12) hold nothing or a PLU code, a whole number from 1 to 100.
+    ''' </summary>
+    Private Sub plausibilityCheck()
+        Dim isRecipe As Boolean = (pufferFile = "\rezept.csv")
+        Dim lastCol As Integer = If(isRecipe, 13, 6)
+        Dim value As String
+        Dim number As Double
+        Dim code As Integer
+        Dim accepted As Boolean
+        For row = 0 To DataGridView1.RowCount - 1
+            For col = 1 To lastCol
+                value = Convert.ToString(DataGridView1.Rows(row).Cells(col).Value).Trim()
+                If value = "" Then
+                    accepted = True
+                ElseIf col = 1 Then
+                    accepted = value.IndexOfAny(";<>".ToCharArray()) < 0
+                ElseIf isRecipe Then
+                    accepted = Integer.TryParse(value, Globalization.NumberStyles.None, Globalization.CultureInfo.InvariantCulture, code) AndAlso code >= 1 AndAlso code <= 100
+                Else
+                    accepted = Double.TryParse(value.Replace(",", "."), Globalization.NumberStyles.AllowDecimalPoint, Globalization.CultureInfo.InvariantCulture, number)
+                End If
+                If Not accepted Then
+                    If isRecipe Then
+                        deleteDataArrayRec(row, col) = value
+                    Else
+                        deleteDataArrayPlu(row, col) = value
+                    End If
+                    DataGridView1.Rows(row).Cells(col).Value = ""
+                End If
+            Next
+        Next
     End Sub
 
 End Class

@@ -52,11 +52,11 @@ Partial Public Class Form1
 
                             ' File.Delete does not throw when the file is already gone, so this
                             ' runs after any answer.
-                            File.Delete(folder + "\plu.csv")
-                            File.Delete(folder + "\rezept.csv")
+                            System.IO.File.Delete(folder + "\plu.csv")
+                            System.IO.File.Delete(folder + "\rezept.csv")
                         Else
-                            File.Delete(folder + "\plu.csv")
-                            File.Delete(folder + "\rezept.csv")
+                            System.IO.File.Delete(folder + "\plu.csv")
+                            System.IO.File.Delete(folder + "\rezept.csv")
                             ' Keeps the close going after No. The working CSVs are already
                             ' deleted.
                             e.Cancel = False
@@ -77,11 +77,11 @@ Partial Public Class Form1
                             SaveFileDialog1.FileName = filename
                             SaveFileDialog1.ShowDialog()
 
-                            File.Delete(folder + "\plu.csv")
-                            File.Delete(folder + "\rezept.csv")
+                            System.IO.File.Delete(folder + "\plu.csv")
+                            System.IO.File.Delete(folder + "\rezept.csv")
                         Else
-                            File.Delete(folder + "\plu.csv")
-                            File.Delete(folder + "\rezept.csv")
+                            System.IO.File.Delete(folder + "\plu.csv")
+                            System.IO.File.Delete(folder + "\rezept.csv")
                             e.Cancel = False
                         End If
                     ElseIf settingLanguage = 2 Then
@@ -100,11 +100,11 @@ Partial Public Class Form1
                             SaveFileDialog1.FileName = filename
                             SaveFileDialog1.ShowDialog()
 
-                            File.Delete(folder + "\plu.csv")
-                            File.Delete(folder + "\rezept.csv")
+                            System.IO.File.Delete(folder + "\plu.csv")
+                            System.IO.File.Delete(folder + "\rezept.csv")
                         Else
-                            File.Delete(folder + "\plu.csv")
-                            File.Delete(folder + "\rezept.csv")
+                            System.IO.File.Delete(folder + "\plu.csv")
+                            System.IO.File.Delete(folder + "\rezept.csv")
                             e.Cancel = False
                         End If
                     End If
@@ -125,6 +125,7 @@ Partial Public Class Form1
 #Region "Autosave button"
 
     Private Sub autoSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles autoSave.Click
+        SaveCsv()
 
         ' First save: ask for a target file. Cancel returns with nothing exported and strFile1
         ' still Nothing, so the next click asks again.
@@ -134,11 +135,11 @@ Partial Public Class Form1
                 Return
             End If
             strFile1 = Me.SaveFileDialog1.FileName
-            ' The size is read from the chosen file before Export writes to it. The closing check
-            ' compares against this value.
-            fileSize1 = My.Computer.FileSystem.GetFileInfo(strFile1).Length
             ' Columns are separated by ";".
             Export(Me.dataGridTab1, strFile1, ";")
+            ' The size is read once Export has written the chosen file. The closing check
+            ' compares against this value.
+            fileSize1 = My.Computer.FileSystem.GetFileInfo(strFile1).Length
             ' Suppresses the save prompt on the next close only.
             SaveYesNo = False
         Else
