@@ -144,7 +144,8 @@ Partial Public Class Form1
 
 
         DataGridView1.Columns(0).ReadOnly = True
-
+        ' The colouring loop above leaves i past the last row; the file is read into strArray from 0.
+        i = 0
 
         'Lire le fichier csv pour pouvoir écrire dans le matrice strArray
         Try
@@ -394,7 +395,8 @@ Partial Public Class Form1
             DataGridView1.Rows(i - 1).Cells(1).Style.ForeColor = Color.Black
         Next
         DataGridView1.Columns(0).ReadOnly = True
-
+        ' The colouring loop above leaves i past the last row; the file is read into strArray from 0.
+        i = 0
 
         'Lire le fichier csv pour pouvoir écrire dans le matrice strArray
         Try
