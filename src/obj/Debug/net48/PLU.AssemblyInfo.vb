@@ -15,7 +15,7 @@ Imports System.Reflection
 <Assembly: System.Reflection.AssemblyCompanyAttribute("PLU"),  _
  Assembly: System.Reflection.AssemblyConfigurationAttribute("Debug"),  _
  Assembly: System.Reflection.AssemblyFileVersionAttribute("1.0.0.0"),  _
- Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+16160357b25dc6bd5c15adf6244d7104b6569468"),  _
+ Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+ea89bd971e3abfdf52b93d145d71efe13903d69c"),  _
  Assembly: System.Reflection.AssemblyProductAttribute("PLU"),  _
  Assembly: System.Reflection.AssemblyTitleAttribute("PLU"),  _
  Assembly: System.Reflection.AssemblyVersionAttribute("1.0.0.0")> 
