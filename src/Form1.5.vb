@@ -51,6 +51,8 @@ Partial Public Class Form1
                     ' pufferFile carries its leading backslash and is appended straight to folder.
                     ' Only the PLU table is unit-converted; recipes never are.
                     If pufferFile = "\plu.csv" Then
+                        ' The port search comes here before any SaveCsv has set folder.
+                        folder = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments)
                         kgOrlbPuffer = kgOrlb
                         unitsConvertPuffer = unitsConvert
                         ' Unit 1 needs no conversion, so the saved values are put back unchanged.
