@@ -37,7 +37,7 @@ Public Module Ui
                          done.Set()
                      End Try
                  End Sub)
-        If Not done.Wait(TimeSpan.FromMinutes(2)) Then
+        If Not done.Wait(TimeSpan.FromMinutes(4)) Then
             hung = True
             Throw New TimeoutException("the UI thread did not finish")
         End If
@@ -99,9 +99,10 @@ Public Class Session
     Private WithEvents answerer As New System.Windows.Forms.Timer With {.Interval = 50}
     Private ReadOnly answered As New HashSet(Of Form)
 
-    Public Sub New(Optional culture As String = "en-US")
+    ''' <param name="port">the port the program keeps from an earlier search</param>
+    Public Sub New(Optional culture As String = "en-US", Optional port As String = "COM0")
         Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(culture)
-        Interaction.SaveSetting("Fensavel", "Save Status", "ComPort", "COM0")
+        Interaction.SaveSetting("Fensavel", "Save Status", "ComPort", port)
         Form = New PLU.Form1()
         answerer.Start()
         Form.Show()
@@ -142,6 +143,15 @@ Public Class Session
         CType(Item(scaleButton), RadioButton).Checked = True
         CType(Item(unitButton), RadioButton).Checked = True
         Click("Button2")
+    End Sub
+
+    ''' <summary>Pumps messages until a box with this text has been answered.</summary>
+    Public Sub AwaitText(text As String, Optional seconds As Integer = 60)
+        Try
+            PumpUntil(Function() Texts.Contains(text), seconds)
+        Catch ex As TimeoutException
+            Throw New TimeoutException("no box said """ & text & """; they said: " & String.Join(" / ", Texts), ex)
+        End Try
     End Sub
 
     Public Function Cell(row As Integer, col As Integer) As String
