@@ -15,6 +15,7 @@ Partial Public Class Form1
     Private Sub OpenFileDialog1_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog1.FileOk
         ' pufferFile decides the table type. The open-menu handlers set it just before showing the
         ' dialog.
+        ' As after Create, the next Save or Write data first refreshes the table it exports.
         saveCsvStatus = True
         If pufferFile = "\plu.csv" Then
 
