@@ -54,6 +54,15 @@ Public Module Ui
         End While
     End Sub
 
+    ''' <summary>A file of the tests' own folder holding these lines; with none, no file.</summary>
+    Public Function TempFile(name As String, ParamArray lines() As String) As String
+        Dim dir = Path.Combine(Path.GetTempPath(), "plu-tests")
+        Directory.CreateDirectory(dir)
+        Dim target = Path.Combine(dir, name)
+        If lines.Length > 0 Then File.WriteAllLines(target, lines) Else File.Delete(target)
+        Return target
+    End Function
+
     Public Function Member(target As Object, name As String) As Object
         Const flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
         Dim type = target.GetType()
@@ -152,6 +161,13 @@ Public Class Session
         Catch ex As TimeoutException
             Throw New TimeoutException("no box said """ & text & """; they said: " & String.Join(" / ", Texts), ex)
         End Try
+    End Sub
+
+    ''' <summary>Types values into a row, from the designation (column 1) on.</summary>
+    Public Sub Fill(row As Integer, ParamArray values() As String)
+        For col = 0 To values.Length - 1
+            Grid.Rows(row).Cells(col + 1).Value = values(col)
+        Next
     End Sub
 
     Public Function Cell(row As Integer, col As Integer) As String

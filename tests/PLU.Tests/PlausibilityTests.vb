@@ -4,12 +4,6 @@
 ''' </summary>
 Public Class PlausibilityTests
 
-    Private Shared Sub Fill(session As Session, row As Integer, ParamArray values() As String)
-        For col = 0 To values.Length - 1
-            session.Grid.Rows(row).Cells(col + 1).Value = values(col)
-        Next
-    End Sub
-
     Private Shared Function Listed(session As Session) As String()
         Return CType(session.Item("deleteData"), ListBox).Items.Cast(Of String).ToArray()
     End Function
@@ -20,8 +14,8 @@ Public Class PlausibilityTests
                    Using session As New Session()
                        session.Choose("RadioButton4", "RadioButton1")
                        session.Click("PLUErstellenToolStripMenuItem")
-                       Fill(session, 0, "Apple", "1,5", "0.25", "", "10", "2")
-                       Fill(session, 3, "A<b>", "-1", "abc", "3", "1,2,3", "")
+                       session.Fill(0, "Apple", "1,5", "0.25", "", "10", "2")
+                       session.Fill(3, "A<b>", "-1", "abc", "3", "1,2,3", "")
                        Invoke(session.Form, "WriterPlausibilityCheck")
 
                        Assert.Equal({"The entries were not correct, please check the deleted entries"}, session.Texts)
@@ -44,7 +38,7 @@ Public Class PlausibilityTests
                    Using session As New Session()
                        session.Choose("RadioButton5", "RadioButton1")
                        session.Click("RezepterstellenToolStripMenuItem")
-                       Fill(session, 1, "Cake;", "1", "100", "0", "101", "2.5", "x")
+                       session.Fill(1, "Cake;", "1", "100", "0", "101", "2.5", "x")
                        Invoke(session.Form, "WriterPlausibilityCheck")
 
                        Dim lines = Listed(session)
@@ -64,7 +58,7 @@ Public Class PlausibilityTests
                    Using session As New Session()
                        session.Choose("RadioButton5", "RadioButton1")
                        session.Click("RezepterstellenToolStripMenuItem")
-                       Fill(session, 0, "Bread", "4", "", "17")
+                       session.Fill(0, "Bread", "4", "", "17")
                        Invoke(session.Form, "WriterPlausibilityCheck")
 
                        Assert.Empty(session.Texts)

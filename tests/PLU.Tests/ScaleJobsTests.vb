@@ -35,20 +35,14 @@ Public Class ScaleJobsTests
         End Sub
     End Class
 
-    Private Shared Sub Fill(session As Session, row As Integer, ParamArray values() As String)
-        For col = 0 To values.Length - 1
-            session.Grid.Rows(row).Cells(col + 1).Value = values(col)
-        Next
-    End Sub
-
     <Fact>
     Public Sub WriteDataSendsThePluRowsInGrams()
         Ui.Run(Sub()
                    Using scale As New ScaleOnPort(), session As New Session(port:=ScaleOnPort.Port)
                        session.Choose("RadioButton4", "RadioButton2")
                        session.Click("PLUErstellenToolStripMenuItem")
-                       Fill(session, 0, "Apple", "0,25", "0.1", "", "", "")
-                       Fill(session, 4, "Pear", "", "", "2", "0,5", "0.1")
+                       session.Fill(0, "Apple", "0,25", "0.1", "", "", "")
+                       session.Fill(4, "Pear", "", "", "2", "0,5", "0.1")
                        session.Answer("Yes")
                        session.Click("dataWriter")
                        session.AwaitText("Writing of PLU file completed")
@@ -64,8 +58,8 @@ Public Class ScaleJobsTests
                    Using scale As New ScaleOnPort(), session As New Session(port:=ScaleOnPort.Port)
                        session.Choose("RadioButton5", "RadioButton1")
                        session.Click("RezepterstellenToolStripMenuItem")
-                       Fill(session, 0, "Bread", "4", "", "17")
-                       Fill(session, 2, "Cake", "1")
+                       session.Fill(0, "Bread", "4", "", "17")
+                       session.Fill(2, "Cake", "1")
                        session.Answer("Yes")
                        session.Click("dataWriter")
                        session.AwaitText("Writing of recipe successful")
@@ -85,7 +79,7 @@ Public Class ScaleJobsTests
                    Using scale As New ScaleOnPort(), session As New Session(port:=ScaleOnPort.Port)
                        session.Choose("RadioButton4", "RadioButton1")
                        session.Click("PLUErstellenToolStripMenuItem")
-                       Fill(session, 99, "Lemon", "30")
+                       session.Fill(99, "Lemon", "30")
                        session.Answer("Yes")
                        session.Click("dataWriter")
                        session.AwaitText("Writing of PLU file completed")
@@ -101,9 +95,7 @@ Public Class ScaleJobsTests
 
     <Fact>
     Public Sub ANakEndsTheTransferAtItsRow()
-        Dim table = Path.Combine(Path.GetTempPath(), "plu-tests", "nak.csv")
-        Directory.CreateDirectory(Path.GetDirectoryName(table))
-        File.WriteAllLines(table, {"Code;Name;Ref;Tare;Nominal;Upper;Lower", "1;Apple;250;;;;", "150;Pear;300;;;;", "3;Plum;20;;;;"})
+        Dim table = TempFile("nak.csv", "Code;Name;Ref;Tare;Nominal;Upper;Lower", "1;Apple;250;;;;", "150;Pear;300;;;;", "3;Plum;20;;;;")
         Ui.Run(Sub()
                    Using scale As New ScaleOnPort(), session As New Session(port:=ScaleOnPort.Port)
                        session.Choose("RadioButton4", "RadioButton1")
@@ -123,7 +115,7 @@ Public Class ScaleJobsTests
                    Using scale As New ScaleOnPort(), session As New Session()
                        session.Choose("RadioButton4", "RadioButton2")
                        session.Click("PLUErstellenToolStripMenuItem")
-                       Fill(session, 0, "Apple", "0,5")
+                       session.Fill(0, "Apple", "0,5")
                        session.Click("AcomportSearch")
                        session.AwaitText("Automatic search was successful, scale is connected to Serial Port (" & ScaleOnPort.Port & ")")
                        Assert.Equal(ScaleOnPort.Port, Interaction.GetSetting("Fensavel", "Save Status", "ComPort"))

@@ -1,14 +1,6 @@
 ''' <summary>Jobs 1-7 and 14: the start view and the table jobs of the File and Help menus.</summary>
 Public Class TableJobsTests
 
-    Private Shared Function TempFile(name As String, ParamArray lines() As String) As String
-        Dim dir = Path.Combine(Path.GetTempPath(), "plu-tests")
-        Directory.CreateDirectory(dir)
-        Dim target = Path.Combine(dir, name)
-        If lines.Length > 0 Then File.WriteAllLines(target, lines) Else File.Delete(target)
-        Return target
-    End Function
-
     <Fact>
     Public Sub StartChoosesScaleAndUnitInTheUserLanguage()
         Ui.Run(Sub()
