@@ -44,6 +44,9 @@ Partial Public Class Form1
                 ' the next PLU run checks the records again.
                 If connectionTestStatus = True Then
                     WriterPlausibilityCheck()
+                    ' A rejection (allowStatus) ends a send here, leaving the list of rejected
+                    ' entries in view.
+                    If allowStatus = True And choosePort = 0 Then Exit Sub
                 End If
                 '######## Umrechnung der Werte in kg ########
 
@@ -193,6 +196,7 @@ Partial Public Class Form1
                 ' disables dataWriter.
                 If pufferFile = "\rezept.csv" Then
                     WriterPlausibilityCheck()
+                    If allowStatus = True And choosePort = 0 Then Exit Sub
                     If strWriterR(1) Is Nothing Then
                         If settingLanguage = 0 Then
                             MsgBox("No data", MsgBoxStyle.Information, "COMPACT SCALE")

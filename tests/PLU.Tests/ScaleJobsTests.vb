@@ -36,17 +36,29 @@ Public Class ScaleJobsTests
     End Class
 
     <Fact>
-    Public Sub WriteDataSendsThePluRowsInGrams()
+    Public Sub WriteDataSendsNothingAfterARejectionThenTheCorrectedRowsInGrams()
         Ui.Run(Sub()
                    Using scale As New ScaleOnPort(), session As New Session(port:=ScaleOnPort.Port)
                        session.Choose("RadioButton4", "RadioButton2")
                        session.Click("PLUErstellenToolStripMenuItem")
                        session.Fill(0, "Apple", "0,25", "0.1", "", "", "")
+                       session.Fill(2, "Plum", "-3")
                        session.Fill(4, "Pear", "", "", "2", "0,5", "0.1")
                        session.Answer("Yes")
                        session.Click("dataWriter")
+                       session.AwaitText("The entries were not correct, please check the deleted entries")
+                       Dim sent = DateTime.Now.AddSeconds(3)
+                       PumpUntil(Function() DateTime.Now > sent)
+                       Assert.Empty(scale.Memory())
+                       Dim listed = CType(session.Item("deleteData"), ListBox)
+                       Assert.True(listed.Visible)
+                       Assert.Equal({"Row 3 =>  | Column 4 = -3"}, listed.Items.Cast(Of String))
+                       Assert.True(session.Item("dataWriter").Enabled)
+
+                       session.Answer("Yes")
+                       session.Click("dataWriter")
                        session.AwaitText("Writing of PLU file completed")
-                       Assert.Equal({"<K080K001;Apple;250;100;;;>", "<K080K005;Pear;;;2000;500;100>"}, scale.Memory())
+                       Assert.Equal({"<K080K001;Apple;250;100;;;>", "<K080K003;Plum;;;;;>", "<K080K005;Pear;;;2000;500;100>"}, scale.Memory())
                        Assert.Equal("0,25", session.Cell(0, 2))
                    End Using
                End Sub)
