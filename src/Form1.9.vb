@@ -175,7 +175,7 @@ Partial Public Class Form1
         Dim info As New System.Diagnostics.ProcessStartInfo
         ' /select makes Explorer open the folder with the PDF highlighted. It does not open the
         ' PDF itself.
-        info.Arguments = "/e,/select," + path + ""
+        info.Arguments = "/e,/select,""" + path + """"
         info.FileName = "explorer.exe"
         System.Diagnostics.Process.Start(info)
     End Sub

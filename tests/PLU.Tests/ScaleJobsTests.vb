@@ -173,16 +173,13 @@ Public Class ScaleJobsTests
         Environment.SetEnvironmentVariable("PATH", AppDomain.CurrentDomain.BaseDirectory & Path.PathSeparator & searchPath)
         Try
             Ui.Run(Sub()
-                       Using session As New Session("de-DE")
+                       Using session As New Session("fr-FR")
                            session.Choose("RadioButton4", "RadioButton1")
                            session.Click("userManual")
                            PumpUntil(Function() File.ReadAllText(log) <> "", 20)
                        End Using
                    End Sub)
-            Dim asked = File.ReadAllText(log)
-            Assert.StartsWith("/e,/select,", asked)
-            Assert.Contains("German", asked)
-            Assert.Contains("Bedienungsanleitung.pdf", asked)
+            Assert.Equal("/e,/select, C:\Program Files\PLU\User Manual\French\Manuel d'utilisation.pdf", File.ReadAllText(log).TrimEnd())
         Finally
             Environment.SetEnvironmentVariable("PATH", searchPath)
             Environment.SetEnvironmentVariable("EXPLORER_LOG", Nothing)
