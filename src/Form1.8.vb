@@ -64,7 +64,6 @@ Partial Public Class Form1
 
         DataGridView1.Rows(0).ReadOnly = False
         DataGridView1.CurrentCell = DataGridView1(0, 0)
-        DataGridView1.AutoResizeColumns()
         DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
         'Gitter mit Zahlen füllen:
         For counterCol = 0 To 13
@@ -143,6 +142,7 @@ Partial Public Class Form1
             DataGridView1.Columns(13).HeaderText = "K12"
         End If
 
+        DataGridView1.AutoResizeColumns()
         ' The recipe number is fixed by the row, so the user cannot edit it.
         DataGridView1.Columns(0).ReadOnly = True
         pluOrReceipeStatus = 1

@@ -90,6 +90,8 @@ Public Class TableJobsTests
                        Assert.Equal("020", session.Cell(19, 0))
                        Assert.Equal("Recipe number", session.Grid.Columns(0).HeaderText)
                        Assert.Equal("K12", session.Grid.Columns(13).HeaderText)
+                       Dim header = TextRenderer.MeasureText("Recipe number", session.Grid.ColumnHeadersDefaultCellStyle.Font)
+                       Assert.True(session.Grid.Columns(0).Width >= header.Width, $"column 0 is {session.Grid.Columns(0).Width} px")
                    End Using
                End Sub)
     End Sub
