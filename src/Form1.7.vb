@@ -38,9 +38,9 @@ Partial Public Class Form1
             DataGridView1.ColumnHeadersDefaultCellStyle.BackColor = Color.Gainsboro
             DataGridView1.ColumnHeadersDefaultCellStyle.ForeColor = Color.Black
 
-        ' Any exception in this block, such as CDbl failing on a non-numeric cell, ends the block
-        ' with no message. The rows are then not added and lastFile keeps its old value, but
-        ' Export below still runs with whatever the table holds.
+        ' Any exception in this block, such as Double.Parse failing on a non-numeric cell, ends
+        ' the block with no message. The rows are then not added and lastFile keeps its old value,
+        ' but Export below still runs with whatever the table holds.
         Try
             If pufferFile = "\plu.csv" Then
                 ' Setting ColumnCount and RowCount makes sure columns 0 to 6 and rows 0 to 99
@@ -175,56 +175,55 @@ Partial Public Class Form1
                                 newarray(i, 6) = DataGridView1.Rows(i).Cells(6).Value
 
                             Else
-                                ' English input may use a comma or a dot as the decimal mark. The
-                                ' comma is replaced before CDbl, so "1,5" becomes 1.5 and is
-                                ' stored as "1500".
+                                ' Input may use a comma or a dot as the decimal mark, in every
+                                ' language. The comma is replaced and the number read without the
+                                ' machine's culture, so "1,5" and "1.5" become 1.5 and are stored as
+                                ' "1500".
                                 If settingLanguage = 0 Then
                                     If Not DataGridView1.Rows(i).Cells(4).Value = Nothing Then
                                         stringX = DataGridView1.Rows(i).Cells(4).Value
                                         stringX = stringX.Replace(",", ".")
-                                        exactValue = CDbl(stringX)
+                                        exactValue = Double.Parse(stringX, Globalization.CultureInfo.InvariantCulture)
                                         newarray(i, 4) = CStr(exactValue * 1000)
                                     End If
 
                                     If Not DataGridView1.Rows(i).Cells(5).Value = Nothing Then
                                         stringX = DataGridView1.Rows(i).Cells(5).Value
                                         stringX = stringX.Replace(",", ".")
-                                        exactValue = CDbl(stringX)
+                                        exactValue = Double.Parse(stringX, Globalization.CultureInfo.InvariantCulture)
                                         newarray(i, 5) = CStr(exactValue * 1000)
                                     End If
 
                                     If Not DataGridView1.Rows(i).Cells(6).Value = Nothing Then
                                         stringX = DataGridView1.Rows(i).Cells(6).Value
                                         stringX = stringX.Replace(",", ".")
-                                        exactValue = CDbl(stringX)
+                                        exactValue = Double.Parse(stringX, Globalization.CultureInfo.InvariantCulture)
                                         newarray(i, 6) = CStr(exactValue * 1000)
                                     End If
 
 
                                 ElseIf settingLanguage = 1 Then
-                                    ' German and French cells are multiplied directly, so the cell
-                                    ' value is converted implicitly by the Visual Basic runtime
-                                    ' under the current culture, without the comma replacement
-                                    ' used for English.
+                                    ' German and French cells are read in the same way as English
+                                    ' ones, in one line each.
                                     If Not DataGridView1.Rows(i).Cells(4).Value = Nothing Then
-                                        newarray(i, 4) = DataGridView1.Rows(i).Cells(4).Value * 1000
+                                        newarray(i, 4) = Double.Parse(DataGridView1.Rows(i).Cells(4).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * 1000
                                     End If
                                     If Not DataGridView1.Rows(i).Cells(5).Value = Nothing Then
-                                        newarray(i, 5) = DataGridView1.Rows(i).Cells(5).Value * 1000
+                                        newarray(i, 5) = Double.Parse(DataGridView1.Rows(i).Cells(5).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * 1000
                                     End If
                                     If Not DataGridView1.Rows(i).Cells(6).Value = Nothing Then
-                                        newarray(i, 6) = DataGridView1.Rows(i).Cells(6).Value * 1000
+                                        newarray(i, 6) = Double.Parse(DataGridView1.Rows(i).Cells(6).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * 1000
                                     End If
 
                                 ElseIf settingLanguage = 2 Then
                                     If Not DataGridView1.Rows(i).Cells(4).Value = Nothing Then
-                                        newarray(i, 4) = DataGridView1.Rows(i).Cells(4).Value * 1000
+                                        newarray(i, 4) = Double.Parse(DataGridView1.Rows(i).Cells(4).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * 1000
                                     End If
                                     If Not DataGridView1.Rows(i).Cells(5).Value = Nothing Then
-                                        newarray(i, 5) = DataGridView1.Rows(i).Cells(5).Value * 1000
+                                        newarray(i, 5) = Double.Parse(DataGridView1.Rows(i).Cells(5).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * 1000
                                     End If
                                     If Not DataGridView1.Rows(i).Cells(6).Value = Nothing Then
-                                        newarray(i, 6) = DataGridView1.Rows(i).Cells(6).Value * 1000
+                                        newarray(i, 6) = Double.Parse(DataGridView1.Rows(i).Cells(6).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * 1000
                                     End If
                                 End If
                             End If
@@ -235,33 +234,33 @@ Partial Public Class Form1
                                 If Not DataGridView1.Rows(i).Cells(2).Value = Nothing Then
                                     stringX = DataGridView1.Rows(i).Cells(2).Value
                                     stringX = stringX.Replace(",", ".")
-                                    exactValue = CDbl(stringX)
+                                    exactValue = Double.Parse(stringX, Globalization.CultureInfo.InvariantCulture)
                                     newarray(i, 2) = CStr(exactValue * 1000)
                                 End If
 
                                 If Not DataGridView1.Rows(i).Cells(3).Value = Nothing Then
                                     stringX = DataGridView1.Rows(i).Cells(3).Value
                                     stringX = stringX.Replace(",", ".")
-                                    exactValue = CDbl(stringX)
+                                    exactValue = Double.Parse(stringX, Globalization.CultureInfo.InvariantCulture)
                                     newarray(i, 3) = CStr(exactValue * 1000)
                                 End If
 
                             ElseIf settingLanguage = 1 Then
                                 If Not DataGridView1.Rows(i).Cells(2).Value = Nothing Then
-                                    newarray(i, 2) = DataGridView1.Rows(i).Cells(2).Value * 1000
+                                    newarray(i, 2) = Double.Parse(DataGridView1.Rows(i).Cells(2).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * 1000
                                 End If
 
                                 If Not DataGridView1.Rows(i).Cells(3).Value = Nothing Then
-                                    newarray(i, 3) = DataGridView1.Rows(i).Cells(3).Value * 1000
+                                    newarray(i, 3) = Double.Parse(DataGridView1.Rows(i).Cells(3).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * 1000
                                 End If
 
                             ElseIf settingLanguage = 2 Then
                                 If Not DataGridView1.Rows(i).Cells(2).Value = Nothing Then
-                                    newarray(i, 2) = DataGridView1.Rows(i).Cells(2).Value * 1000
+                                    newarray(i, 2) = Double.Parse(DataGridView1.Rows(i).Cells(2).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * 1000
                                 End If
 
                                 If Not DataGridView1.Rows(i).Cells(3).Value = Nothing Then
-                                    newarray(i, 3) = DataGridView1.Rows(i).Cells(3).Value * 1000
+                                    newarray(i, 3) = Double.Parse(DataGridView1.Rows(i).Cells(3).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * 1000
                                 End If
                             End If
 
@@ -279,7 +278,7 @@ Partial Public Class Form1
                                     If Not DataGridView1.Rows(i).Cells(4).Value = Nothing Then
                                         stringX = DataGridView1.Rows(i).Cells(4).Value
                                         stringX = stringX.Replace(",", ".")
-                                        exactValue = CDbl(stringX)
+                                        exactValue = Double.Parse(stringX, Globalization.CultureInfo.InvariantCulture)
                                         ' 453.59237 is the number of grams in one pound. Example:
                                         ' 2 lb becomes 907.18474 g.
                                         newarray(i, 4) = CStr(exactValue * (453.59237))
@@ -288,35 +287,35 @@ Partial Public Class Form1
                                     If Not DataGridView1.Rows(i).Cells(5).Value = Nothing Then
                                         stringX = DataGridView1.Rows(i).Cells(5).Value
                                         stringX = stringX.Replace(",", ".")
-                                        exactValue = CDbl(stringX)
+                                        exactValue = Double.Parse(stringX, Globalization.CultureInfo.InvariantCulture)
                                         newarray(i, 5) = CStr(exactValue * (453.59237))
                                     End If
 
                                     If Not DataGridView1.Rows(i).Cells(6).Value = Nothing Then
                                         stringX = DataGridView1.Rows(i).Cells(6).Value
                                         stringX = stringX.Replace(",", ".")
-                                        exactValue = CDbl(stringX)
+                                        exactValue = Double.Parse(stringX, Globalization.CultureInfo.InvariantCulture)
                                         newarray(i, 6) = CStr(exactValue * (453.59237))
                                     End If
                                 ElseIf settingLanguage = 1 Then
                                     If Not DataGridView1.Rows(i).Cells(4).Value = Nothing Then
-                                        newarray(i, 4) = DataGridView1.Rows(i).Cells(4).Value * (453.59237)
+                                        newarray(i, 4) = Double.Parse(DataGridView1.Rows(i).Cells(4).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * (453.59237)
                                     End If
                                     If Not DataGridView1.Rows(i).Cells(5).Value = Nothing Then
-                                        newarray(i, 5) = DataGridView1.Rows(i).Cells(5).Value * (453.59237)
+                                        newarray(i, 5) = Double.Parse(DataGridView1.Rows(i).Cells(5).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * (453.59237)
                                     End If
                                     If Not DataGridView1.Rows(i).Cells(6).Value = Nothing Then
-                                        newarray(i, 6) = DataGridView1.Rows(i).Cells(6).Value * (453.59237)
+                                        newarray(i, 6) = Double.Parse(DataGridView1.Rows(i).Cells(6).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * (453.59237)
                                     End If
                                 ElseIf settingLanguage = 2 Then
                                     If Not DataGridView1.Rows(i).Cells(4).Value = Nothing Then
-                                        newarray(i, 4) = DataGridView1.Rows(i).Cells(4).Value * (453.59237)
+                                        newarray(i, 4) = Double.Parse(DataGridView1.Rows(i).Cells(4).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * (453.59237)
                                     End If
                                     If Not DataGridView1.Rows(i).Cells(5).Value = Nothing Then
-                                        newarray(i, 5) = DataGridView1.Rows(i).Cells(5).Value * (453.59237)
+                                        newarray(i, 5) = Double.Parse(DataGridView1.Rows(i).Cells(5).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * (453.59237)
                                     End If
                                     If Not DataGridView1.Rows(i).Cells(6).Value = Nothing Then
-                                        newarray(i, 6) = DataGridView1.Rows(i).Cells(6).Value * (453.59237)
+                                        newarray(i, 6) = Double.Parse(DataGridView1.Rows(i).Cells(6).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * (453.59237)
                                     End If
                                 End If
 
@@ -326,29 +325,29 @@ Partial Public Class Form1
                                 If Not DataGridView1.Rows(i).Cells(2).Value = Nothing Then
                                     stringX = DataGridView1.Rows(i).Cells(2).Value
                                     stringX = stringX.Replace(",", ".")
-                                    exactValue = CDbl(stringX)
+                                    exactValue = Double.Parse(stringX, Globalization.CultureInfo.InvariantCulture)
                                     newarray(i, 2) = CStr(exactValue * (453.59237))
                                 End If
 
                                 If Not DataGridView1.Rows(i).Cells(3).Value = Nothing Then
                                     stringX = DataGridView1.Rows(i).Cells(3).Value
                                     stringX = stringX.Replace(",", ".")
-                                    exactValue = CDbl(stringX)
+                                    exactValue = Double.Parse(stringX, Globalization.CultureInfo.InvariantCulture)
                                     newarray(i, 3) = CStr(exactValue * (453.59237))
                                 End If
                             ElseIf settingLanguage = 1 Then
                                 If Not DataGridView1.Rows(i).Cells(2).Value = Nothing Then
-                                    newarray(i, 2) = DataGridView1.Rows(i).Cells(2).Value * (453.59237)
+                                    newarray(i, 2) = Double.Parse(DataGridView1.Rows(i).Cells(2).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * (453.59237)
                                 End If
                                 If Not DataGridView1.Rows(i).Cells(3).Value = Nothing Then
-                                    newarray(i, 3) = DataGridView1.Rows(i).Cells(3).Value * (453.59237)
+                                    newarray(i, 3) = Double.Parse(DataGridView1.Rows(i).Cells(3).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * (453.59237)
                                 End If
                             ElseIf settingLanguage = 2 Then
                                 If Not DataGridView1.Rows(i).Cells(2).Value = Nothing Then
-                                    newarray(i, 2) = DataGridView1.Rows(i).Cells(2).Value * (453.59237)
+                                    newarray(i, 2) = Double.Parse(DataGridView1.Rows(i).Cells(2).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * (453.59237)
                                 End If
                                 If Not DataGridView1.Rows(i).Cells(3).Value = Nothing Then
-                                    newarray(i, 3) = DataGridView1.Rows(i).Cells(3).Value * (453.59237)
+                                    newarray(i, 3) = Double.Parse(DataGridView1.Rows(i).Cells(3).Value.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) * (453.59237)
                                 End If
                             End If
 

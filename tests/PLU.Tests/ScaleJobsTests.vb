@@ -65,6 +65,33 @@ Public Class ScaleJobsTests
     End Sub
 
     <Fact>
+    Public Sub WriteDataReadsKilogramsWithADecimalPointOrCommaInEveryLanguage()
+        Ui.Run(Sub()
+                   Dim regional = Threading.Thread.CurrentThread.CurrentCulture
+                   Try
+                       Using scale As New ScaleOnPort()
+                           ' nl-NL writes decimals with a comma and gets the English texts.
+                           Dim cultures = {"nl-NL", "de-DE", "fr-FR"}
+                           For row = 0 To cultures.Length - 1
+                               Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(cultures(row))
+                               Using session As New Session(cultures(row), ScaleOnPort.Port)
+                                   session.Choose("RadioButton4", "RadioButton2")
+                                   session.Click("PLUErstellenToolStripMenuItem")
+                                   session.Fill(row, "Apple", "0.5", "1,5")
+                                   session.Answer("Yes")
+                                   session.Click("dataWriter")
+                                   PumpUntil(Function() session.Texts.Count = 2, 60)
+                               End Using
+                           Next
+                           Assert.Equal({"<K080K001;Apple;500;1500;;;>", "<K080K002;Apple;500;1500;;;>", "<K080K003;Apple;500;1500;;;>"}, scale.Memory())
+                       End Using
+                   Finally
+                       Threading.Thread.CurrentThread.CurrentCulture = regional
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub WriteDataSendsTheRecipeThenDeleteRecipeMemoryClearsIt()
         Ui.Run(Sub()
                    Using scale As New ScaleOnPort(), session As New Session(port:=ScaleOnPort.Port)
