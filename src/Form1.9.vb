@@ -17,9 +17,10 @@ Partial Public Class Form1
 
         Try
             strFile2 = folder & pufferFile
-            ' FileInfo.Length throws if this file does not exist; the empty Catch then skips the
-            ' prompt and leaves e.Cancel alone, so the form closes without asking.
-            fileSize2 = My.Computer.FileSystem.GetFileInfo(strFile2).Length
+            ' A table whose working copy was never written counts as changed (-1). With no table
+            ' open, FileInfo.Length throws; the empty Catch then skips the prompt and leaves
+            ' e.Cancel alone, so the form closes without asking.
+            fileSize2 = If(pufferFile <> "" AndAlso Not System.IO.File.Exists(strFile2), -1, My.Computer.FileSystem.GetFileInfo(strFile2).Length)
 
 
             ' fileSize1 is taken when the first autosave picks a file. Any difference in size

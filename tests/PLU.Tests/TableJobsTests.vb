@@ -168,6 +168,16 @@ Public Class TableJobsTests
                        Assert.False(File.Exists(workingCopy))
                        Assert.True(session.Form.IsDisposed OrElse Not session.Form.Visible)
                    End Using
+
+                   ' A table that was neither written nor saved has no working copy yet.
+                   Using session As New Session()
+                       session.Choose("RadioButton4", "RadioButton1")
+                       session.Click("PLUErstellenToolStripMenuItem")
+                       session.Grid.Rows(0).Cells(1).Value = "Apple"
+                       session.Answer("No")
+                       session.Click("appEnd")
+                       Assert.Equal({"Do you want to save the data?"}, session.Texts)
+                   End Using
                End Sub)
     End Sub
 End Class
