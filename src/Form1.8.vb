@@ -26,9 +26,11 @@ Partial Public Class Form1
         SaveFileDialog1.FileName = fname
 
         ' The export itself runs in the FileOk handler, which fires only when the user confirms.
-        SaveFileDialog1.ShowDialog()
+        ' Cancel keeps strFile1 and the prompt on close as they were.
+        If SaveFileDialog1.ShowDialog() <> DialogResult.OK Then
+            Return
+        End If
 
-        ' FileName is read whatever the dialog result was.
         strFile1 = SaveFileDialog1.FileName
         SaveYesNo = False
     End Sub
