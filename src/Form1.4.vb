@@ -119,9 +119,10 @@ Partial Public Class Form1
             GroupBox2.Text = "Unité"
             RadioButton4.Text = "BALANCE COMPACTE STANDARD"
             RadioButton5.Text = "BALANCE COMPACTE PROFESSIONAL"
-            ' The French branch does not set the three unit button texts, so they keep whatever
-            ' text they had before.
             RadioButton2.Checked = True
+            RadioButton2.Text = "(kg) kilogramme"
+            RadioButton1.Text = "(g) gramme"
+            RadioButton3.Text = "(lb) livre"
         End If
     End Sub
 
