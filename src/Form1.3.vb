@@ -582,10 +582,10 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Handles dataWriter.Click despite its name. After a Yes, it saves the CSV if needed and sends
-    ''' the grid to the scale.
+    ''' Connection > Write data. After a Yes, it saves the CSV if needed and sends the grid to the
+    ''' scale.
     ''' </summary>
-    Private Sub SetPortToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dataWriter.Click
+    Private Sub dataWriter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dataWriter.Click
 
         Dim ANTWORT2 As MsgBoxResult
         If settingLanguage = 0 Then

@@ -16,7 +16,7 @@ Partial Public Class Form1
         ' return no more.
         Dim portDescription1(200) As String 'ports (port name Ex: COM1, COM3)
         Dim PortSum As Integer 'port number
-        Dim PortSuRnr As Integer 'port number
+        Dim PortMaxIndex As Integer 'highest port index
         Dim Indexcount As Integer 'loop number
 
         PortSum = 0
@@ -29,8 +29,8 @@ Partial Public Class Form1
             Dim Port_nummeric As Integer
             ' UBound is the port count minus one. With no ports it is -1, both loops run zero
             ' times and the no-ports message follows.
-            PortSuRnr = UBound(portDescription)
-            portIndex = PortSuRnr
+            PortMaxIndex = UBound(portDescription)
+            portIndex = PortMaxIndex
 
             ProgressBar1.Visible = True
             Label1.Visible = True
@@ -41,7 +41,7 @@ Partial Public Class Form1
             ElseIf settingLanguage = 2 Then
                 Label1.Text = "Recherche port.................."
             End If
-            For Indexcount = 0 To PortSuRnr
+            For Indexcount = 0 To PortMaxIndex
                 portDescription1(Indexcount) = portDescription(Indexcount)
             Next
             'search port description
@@ -52,14 +52,14 @@ Partial Public Class Form1
                 str = Port_objekt("Name")
                 Port_check = Split(str, " ")
                 Port_nummeric = UBound(Port_check)
-                If PortSuRnr > 2 Then
+                If PortMaxIndex > 2 Then
                     ' Step per match when the highest port index is above 2, e.g. 4 gives CInt(100
                     ' / 4 - 1) = 24. With fewer ports each match adds 20.
-                    LoadingTime = CInt((100 / PortSuRnr) - 1) 'progress bar count
+                    LoadingTime = CInt((100 / PortMaxIndex) - 1) 'progress bar count
                 Else
                     LoadingTime = 20
                 End If
-                For i As Integer = 0 To PortSuRnr
+                For i As Integer = 0 To PortMaxIndex
                     ' A device matches when the last word of its name is the port name in
                     ' brackets, e.g. "USB Serial Port (COM3)" ends in "(COM3)". Devices whose
                     ' names lack such a suffix are never listed.
@@ -223,14 +223,14 @@ Partial Public Class Form1
 
     Private Sub transferTest_Click(sender As Object, e As EventArgs) Handles transferTest.Click
         allowTest = True
-        TestandAuto()
+        TestChosenPort()
     End Sub
 
     ''' <summary>
     ''' Tests the port picked in CheckedListBox1: clears the port list, puts that port alone in
     ''' PortNameList2 and starts connectionRoutine with choosePort 2.
     ''' </summary>
-    Private Sub TestandAuto() 'Test mit bestimmter Com-port
+    Private Sub TestChosenPort() 'Test mit bestimmter Com-port
         Dim readyForTest() As String
         Dim realTransfer As String
         Dim transferNumeric As Integer
