@@ -325,9 +325,8 @@ Partial Public Class Form1
         Select Case treatStatus
 
             Case 0
-                ' Chr(6) is ASCII ACK: the scale on the current port answered, so that port is
-                ' kept.
-                If InStr(ReceivedData, Chr(6)) > 0 Then
+                ' ACK: the scale on the current port answered, so that port is kept.
+                If InStr(ReceivedData, Chr(ack)) > 0 Then
                     ReceivedData = ""
                     Timer1.Enabled = False
                     ProgressBar1.Visible = False
@@ -427,7 +426,7 @@ Partial Public Class Form1
                     pluOpen.Enabled = True
                     rezeptOpen.Enabled = True
                     dataWriter.Enabled = True
-                ElseIf InStr(ReceivedData, Chr(21)) > 0 Then
+                ElseIf InStr(ReceivedData, Chr(nack)) > 0 Then
                     ReceivedData = ""
                     transferTest.Enabled = True
                     ProgressBar1.Visible = False
@@ -476,13 +475,13 @@ Partial Public Class Form1
             Case 1
                 ' An ACK during transfer advances countR once and sends the next row. The timer
                 ' stays off until connectionRoutine acts.
-                If InStr(ReceivedData, Chr(6)) > 0 Then
+                If InStr(ReceivedData, Chr(ack)) > 0 Then
                     ReceivedData = ""
                     Timer1.Enabled = False
                     countR += 1
                     connectionRoutine()
                     Exit Select
-                ElseIf InStr(ReceivedData, Chr(21)) > 0 Then
+                ElseIf InStr(ReceivedData, Chr(nack)) > 0 Then
                     ReceivedData = ""
                     transferTest.Enabled = True
                     ProgressBar1.Visible = False
@@ -517,7 +516,7 @@ Partial Public Class Form1
 
                 ' Both branches above leave the Select, so reaching this line means neither byte
                 ' was found and this condition always holds.
-                If InStr(ReceivedData, Chr(6)) <= 0 Or InStr(ReceivedData, Chr(21)) <= 0 Then
+                If InStr(ReceivedData, Chr(ack)) <= 0 Or InStr(ReceivedData, Chr(nack)) <= 0 Then
                     ReceivedData = ""
                     transferTest.Enabled = True
                     ProgressBar1.Visible = False
