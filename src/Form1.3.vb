@@ -237,7 +237,7 @@ Partial Public Class Form1
         ' command line.
         command_str = Command()
         cmd_str = command_str.Split(str_delim.ToCharArray)
-        first_ele = cmd_str(0).ToString
+        first_ele = cmd_str(0)
 
         Timer1.Enabled = False
 

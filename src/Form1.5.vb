@@ -235,9 +235,8 @@ Partial Public Class Form1
                         Dim i As Integer
                         For i = 1 To 100
                             ' Builds the three-digit slot number: i = 7 gives "007", so slot 7
-                            ' becomes "<K080K007;;;;;;>". N0 adds no group separator below 1000,
-                            ' so Val reads the number back unchanged.
-                            Index = Format(Val(i.ToString("N0")), "000")
+                            ' becomes "<K080K007;;;;;;>".
+                            Index = Format(i, "000")
                             strWriterP(i) = Start & Index & Ende
                         Next
 
@@ -259,7 +258,7 @@ Partial Public Class Form1
                         For i = 1 To 20
                             ' For example, slot 3 becomes "<K081K003;;" followed by twelve
                             ' ";"-separated 255 fields and ">".
-                            Index = Format(Val(i.ToString("N0")), "000")
+                            Index = Format(i, "000")
                             strWriterR(i) = Start & Index & Ende
                         Next
 

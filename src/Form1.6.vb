@@ -302,9 +302,8 @@ Partial Public Class Form1
         Next
 
         For x = 0 To 99
-            ' (x + 1) goes through "N0", Val and "000" to give three-digit codes: row 0 gets
-            ' "001", row 99 gets "100".
-            DataGridView1.Rows(x).Cells(0).Value = Format(Val((x + 1).ToString("N0")), "000")
+            ' Three-digit codes: row 0 gets "001", row 99 gets "100".
+            DataGridView1.Rows(x).Cells(0).Value = Format(x + 1, "000")
             DataGridView1.Rows(x).Cells(0).Style.BackColor = Color.LemonChiffon
             DataGridView1.Rows(x).Cells(0).Style.ForeColor = Color.Black
 

@@ -78,7 +78,7 @@ Partial Public Class Form1
         For counterRow = 0 To 19
             ' This gives three-digit numbers, for example row index 4 becomes "005", and the rows
             ' run from "001" to "020".
-            DataGridView1.Rows(counterRow).Cells(0).Value = Format(Val((counterRow + 1).ToString("N0")), "000")
+            DataGridView1.Rows(counterRow).Cells(0).Value = Format(counterRow + 1, "000")
             DataGridView1.Rows(counterRow).Cells(0).Style.BackColor = Color.LemonChiffon
             DataGridView1.Rows(counterRow).Cells(0).Style.ForeColor = Color.Black
             DataGridView1.Rows(counterRow).Cells(1).Style.BackColor = Color.LightYellow
