@@ -19,11 +19,9 @@ Partial Public Class Form1
             SaveCsv()
         End If
 
-        Dim fname As String
         ' strFile1 is Nothing right after a recipe is created, and GetFileName then returns
         ' Nothing, so the dialog opens without a preset name.
-        fname = System.IO.Path.GetFileName(strFile1)
-        SaveFileDialog1.FileName = fname
+        SaveFileDialog1.FileName = System.IO.Path.GetFileName(strFile1)
 
         ' The export itself runs in the FileOk handler, which fires only when the user confirms.
         ' Cancel keeps strFile1 and the prompt on close as they were.
@@ -36,12 +34,9 @@ Partial Public Class Form1
     End Sub
 
     Private Sub SaveFileDialog1_FileOk(sender As Object, e As CancelEventArgs) Handles SaveFileDialog1.FileOk
-        Dim filename As String
-
-        filename = SaveFileDialog1.FileName
         ' The ";" separator must match the Split(";") that WriterPlausibilityCheck uses on the
         ' stored lines.
-        Export(dataGridTab1, filename, ";")
+        Export(dataGridTab1, SaveFileDialog1.FileName, ";")
     End Sub
 
     Private Sub RezepterstellenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RezepterstellenToolStripMenuItem.Click
